@@ -7,8 +7,7 @@ Public Class DownLoadState
     End Sub
     Public Sub setContent(ByVal text As String)
         Label1.Text = text
-        ' With the default Maximum of 100, a 101st call throws ArgumentOutOfRangeException.
-        ProgressBar1.Value = ProgressBar1.Value + 1
+        ProgressBar1.Value = (ProgressBar1.Value + 1) Mod (ProgressBar1.Maximum + 1)
         Application.DoEvents()
     End Sub
 
