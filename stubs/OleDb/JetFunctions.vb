@@ -17,8 +17,8 @@ Namespace OleDb
         End Function
     End Class
 
-    ''' <summary>True is -1, as in Jet.</summary>
-    <SqliteFunction(Name:="IsNull", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    ''' <summary>Jet's IsNull, renamed in the SQL as IsNull is a keyword in SQLite. True is -1.</summary>
+    <SqliteFunction(Name:="JetIsNull", Arguments:=1, FuncType:=FunctionType.Scalar)>
     Public Class JetIsNull
         Inherits SqliteFunction
         Public Overrides Function Invoke(ByVal args() As Object) As Object

@@ -1,13 +1,14 @@
 ' Stand-in for System.Data.OleDb.OleDbCommand and its parameters, which Mono lacks. It turns the Jet
 ' SQL that it is given into SQLite's: #y/m/d# date literals become text in the form in which
 ' DateTime parameters are stored, and @name placeholders outside quoted text are bound by position,
-' in the order of the parameter collection, as OleDb binds them.
+' in the order of the parameter collection, as OleDb binds them. IsNull, a keyword in SQLite, is
+' called as JetIsNull.
 Namespace OleDb
     Public Class OleDbCommand
         Public CommandText As String
         Public Connection As OleDbConnection
         Public ReadOnly Parameters As New OleDbParameterCollection
-        Private Shared ReadOnly JetTokens As New Regex("'(?:[^']|'')*'|#\s*(\d+)/(\d+)/(\d+)\s*#|@\w+")
+        Private Shared ReadOnly JetTokens As New Regex("'(?:[^']|'')*'|#\s*(\d+)/(\d+)/(\d+)\s*#|@\w+|\bIsNull(?=\s*\()", RegexOptions.IgnoreCase)
 
         Public Sub New(Optional ByVal sql As String = "", Optional ByVal connection As OleDbConnection = Nothing)
             CommandText = sql
@@ -51,6 +52,7 @@ Namespace OleDb
 
         Private Shared Function ToSqlite(ByVal token As Match) As String
             If token.Value.StartsWith("@") Then Return "?"
+            If token.Value.Equals("IsNull", StringComparison.OrdinalIgnoreCase) Then Return "JetIsNull"
             If token.Value.StartsWith("#") Then
                 Return "'" & StoredValue(New DateTime(CInt(token.Groups(1).Value), CInt(token.Groups(2).Value), CInt(token.Groups(3).Value))).ToString & "'"
             End If
