@@ -1,5 +1,3 @@
-Imports Teldalor
-
 Public Class BloodGlucoseTests
     Private ReadOnly gd As New GetData("U1")
     Private ReadOnly Monday As Date = #3/2/2026#
@@ -12,10 +10,6 @@ Public Class BloodGlucoseTests
     Private Sub Download(ByVal day As Date, ByVal hour As Integer, ByVal slot As Integer, ByVal value As Double, Optional ByVal bgType As Integer = 0)
         gd.AddResult(Para("U1", day, day.AddHours(hour), slot, 1, value, 0, 0, bgType, "", Now, "P1"))
     End Sub
-
-    Private Shared Function Column(ByVal dt As DataTable, ByVal name As String) As String()
-        Return dt.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString).ToArray
-    End Function
 
     <Fact>
     Public Sub ReadingsAreAddedListedEditedAndDeleted()

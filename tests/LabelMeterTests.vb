@@ -1,15 +1,9 @@
-Imports Teldalor
-
 Public Class LabelMeterTests
     Private ReadOnly gd As New GetData
 
     Public Sub New()
         Fresh()
     End Sub
-
-    Private Shared Function Column(ByVal dt As DataTable, ByVal name As String) As String()
-        Return dt.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString).ToArray
-    End Function
 
     <Fact>
     Public Sub LabelsAndListsComeInTheUsersLanguage()

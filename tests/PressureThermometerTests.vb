@@ -1,5 +1,3 @@
-Imports Teldalor
-
 Public Class PressureThermometerTests
     Private ReadOnly gd As New GetData("U1")
     Private ReadOnly Monday As Date = #3/2/2026#
@@ -17,10 +15,6 @@ Public Class PressureThermometerTests
     Private Sub Temperature(ByVal time As Date, ByVal type As Integer, ByVal value As Double)
         gd.AddResult(Para("U1", time.Date, time, 0, type, value, 0, 0, 0, "", Now, ""))
     End Sub
-
-    Private Shared Function Column(ByVal dt As DataTable, ByVal name As String) As String()
-        Return dt.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString).ToArray
-    End Function
 
     <Fact>
     Public Sub PressureReadingsAreListedEditedChartedAndSummedUp()

@@ -1,5 +1,3 @@
-Imports Teldalor
-
 Public Class ScreenTests
     Public Sub New()
         Fresh()
@@ -30,6 +28,8 @@ Public Class ScreenTests
             Assert.Equal(GetData.ChartGroup.MDate, CType(panel.ChartGroupComboBox1.ComboBox1.SelectedValue, GetData.ChartGroup))
             Assert.True(panel.ChartGroupComboBox1.Visible AndAlso panel.SlotComboBox1.Visible)
             Assert.Equal("Measure", panel.cb_Measure_QC.Text)
+            Assert.Equal(panel.ChartGroupComboBox1.Top + 33, panel.cb_Measure_QC.Top)
+            Assert.Equal(panel.DTP_BGFrom.Right + 10, panel.Label3.Left)
             For Each preset In {New With {.Index = 0, .From = Today.AddMonths(-1)}, New With {.Index = 2, .From = Today.AddMonths(-6)}, New With {.Index = 3, .From = Today.AddYears(-1)}}
                 panel.ComboBox1.SelectedIndex = preset.Index
                 Assert.Equal(preset.From, panel.DTP_BGFrom.Value.Date)

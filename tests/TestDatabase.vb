@@ -20,6 +20,11 @@ Public Module TestDatabase
         Return cmd.Parameters
     End Function
 
+    ''' <summary>A column of a result as text, row by row.</summary>
+    Public Function Column(ByVal dt As DataTable, ByVal name As String) As String()
+        Return dt.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString).ToArray
+    End Function
+
     ''' <summary>Rows that no GetData method writes (meters, extra labels, live update).</summary>
     Public Sub Insert(ByVal sql As String, ByVal ParamArray values() As Object)
         Call New DBAccess_OleDB(DataDb).ExecuteCmd(sql, Para(values))

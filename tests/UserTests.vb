@@ -1,5 +1,3 @@
-Imports Teldalor
-
 Public Class UserTests
     Private ReadOnly gd As New GetData
 
@@ -20,8 +18,8 @@ Public Class UserTests
         gd.AddUser(Profile("U1", "Adam"))
         Assert.False(gd.ifFirstLogin())
         Assert.Equal(2S, gd.getUserNum())
-        Assert.Equal({"Adam", "Zoe"}, gd.getUserName().Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
-        Assert.Equal({"U1", "U2"}, gd.getUserID().Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
+        Assert.Equal({"Adam", "Zoe"}, Column(gd.getUserName(), "UP_Name"))
+        Assert.Equal({"U1", "U2"}, Column(gd.getUserID(), "UP_UserID"))
         Assert.Equal("U2", gd.getUserID("Zoe"))
         Assert.True(gd.ifUserNameExist(" Zoe "))
         Assert.True(gd.ifUserIDExist("U1"))
