@@ -14,14 +14,14 @@ Public Class BloodGlucoseTests
     <Fact>
     Public Sub ReadingsAreAddedListedEditedAndDeleted()
         Dim tuesday As Date = Monday.AddDays(1)
-        gd.AddGBData("U1", Para(tuesday, tuesday.AddHours(9), 2, 130.5, "typed"))
+        gd.AddGBData("U1", Para(tuesday, tuesday.AddHours(9), 2, 130.6, "typed"))
         Download(Monday, 8, 1, 101)
         Assert.True(gd.ifExist(1, Para("U1", Monday, Monday.AddHours(8), 101)))
         Assert.False(gd.ifExist(1, Para("U1", Monday, Monday.AddHours(8), 102)))
 
         Dim list As DataTable = gd.getBGData(Monday, tuesday, 0, "en", False)
         Assert.Equal({"After breakfast", "Before breakfast"}, Column(list, "LI_Context"))
-        Assert.Equal(130.5, CDbl(list.Rows(0)("MR_Value1")))
+        Assert.Equal(130.6, CDbl(list.Rows(0)("MR_Value1")))
         Dim id As Integer = CInt(list.Rows(1)("MR_AutoID"))
         Assert.Equal("P1", gd.getMProjCode(id.ToString))
 
@@ -32,7 +32,7 @@ Public Class BloodGlucoseTests
 
         Assert.Equal(1, gd.delBGData(id))
         Assert.Equal("", gd.getMProjCode(id.ToString))
-        Assert.Equal({"130.5"}, Column(gd.getBGDataString(Monday, tuesday, 0, "en", True, False), "MR_Value1"))
+        Assert.Equal({"130.6"}, Column(gd.getBGDataString(Monday, tuesday, 0, "en", True, False), "MR_Value1"))
     End Sub
 
     <Fact>

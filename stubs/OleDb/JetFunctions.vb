@@ -5,7 +5,7 @@ Namespace OleDb
     Public Class JetCSng
         Inherits SqliteFunction
         Public Overrides Function Invoke(ByVal args() As Object) As Object
-            Return CSng(args(0))
+            Return CDbl(CDec(CSng(args(0))))
         End Function
     End Class
 
