@@ -87,9 +87,13 @@ Public Class BGDataCondition
 
     ''' <summary>
     ''' Also handles cb_Measure_QC, so changing it re-applies the preset range for ComboBox1's
-    ''' current index; index -1 or above 3 leaves the dates as they are.
+    ''' current index; index -1 or above 3, or a range of the user's own (RadioButton2), leaves the
+    ''' dates as they are.
     ''' </summary>
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged, cb_Measure_QC.SelectedIndexChanged
+        If RadioButton2.Checked Then
+            Exit Sub
+        End If
         Select Case ComboBox1.SelectedIndex
             Case 0
                 DTP_BGFrom.Value = DateAdd(DateInterval.Month, -1, Today)
@@ -139,7 +143,7 @@ Public Class BGDataCondition
         End If
 
         ' Selects "Measure"; when the index changes, the shared handler resets the dates to the
-        ' preset.
+        ' preset, unless the user's own range is chosen.
         cb_Measure_QC.SelectedIndex = 0
 
     End Sub

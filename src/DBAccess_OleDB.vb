@@ -28,13 +28,13 @@ Public Class DBAccess_OleDB
         End Try
     End Function
     ''' <summary>
-    ''' The connection stays open for the reader until ClearConnect.
+    ''' The connection stays open for the reader until the reader is closed.
     ''' </summary>
     Public Function ExecuteCmdPar(ByVal sql As String) As OleDb.OleDbDataReader
         Return ExecuteCmdPar(sql, Nothing)
     End Function
     Public Function ExecuteCmdPar(ByVal sql As String, ByVal Para As OleDb.OleDbParameterCollection) As OleDb.OleDbDataReader
-        Return CreateCommand(sql, Para).ExecuteReader()
+        Return CreateCommand(sql, Para).ExecuteReader(CommandBehavior.CloseConnection)
     End Function
     ''' <summary>
     ''' Returns Nothing when no row comes back.

@@ -191,12 +191,13 @@ Public Class GetData
             End If
             ' Same threshold rule as the BG statistics: T1 alone keeps values above it, T2 alone
             ' keeps values below it, and both keep T2 through T1 inclusive.
+            ' Str writes the Single with a period whatever the culture, as SQL needs.
             If T1 <> 0 AndAlso T2 = 0 Then
-                strSelect += " and MR_Value1 > " & T1
+                strSelect += " and MR_Value1 > " & Str(T1)
             ElseIf T1 = 0 AndAlso T2 <> 0 Then
-                strSelect += " and MR_Value1 < " & T2
+                strSelect += " and MR_Value1 < " & Str(T2)
             ElseIf T1 <> 0 AndAlso T2 <> 0 Then
-                strSelect += " and MR_Value1 <= " & T1 & " and MR_Value1 >= " & T2
+                strSelect += " and MR_Value1 <= " & Str(T1) & " and MR_Value1 >= " & Str(T2)
             End If
 
             dt = cnn.GetDataTable(strSelect)
@@ -433,6 +434,7 @@ Public Class GetData
             If dr.Read = True Then
                 MeterID = dr.GetString(0)
             End If
+            dr.Close()
             Return MeterID
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -451,6 +453,7 @@ Public Class GetData
             If dr.Read = True Then
                 MeterID = dr.GetString(0)
             End If
+            dr.Close()
             Return MeterID
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -469,6 +472,7 @@ Public Class GetData
             If dr.Read = True Then
                 Meter_IsHID = dr.GetBoolean(0)
             End If
+            dr.Close()
             Return Meter_IsHID
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -487,6 +491,7 @@ Public Class GetData
                 ' and the method returns 0.
                 UserNo = Convert.ToInt32(dr.GetValue(0))
             End If
+            dr.Close()
             Return UserNo
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -506,6 +511,7 @@ Public Class GetData
                 ' gives 0.
                 UserNo = Convert.ToInt32(dr.GetValue(0))
             End If
+            dr.Close()
             Return UserNo
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -523,6 +529,7 @@ Public Class GetData
             If dr.Read = True Then
                 MeterName = dr.GetString(0)
             End If
+            dr.Close()
             Return MeterName
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -542,6 +549,7 @@ Public Class GetData
             If dr.Read = True Then
                 meterid = dr.GetString(0)
             End If
+            dr.Close()
             Return meterid
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -560,6 +568,7 @@ Public Class GetData
             If dr.Read = True Then
                 ShowType = dr.GetString(0)
             End If
+            dr.Close()
             Return ShowType
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -1522,6 +1531,7 @@ Public Class GetData
             If dr.Read = True Then
                 ValueCountEx = Convert.ToInt16(dr.GetValue(0))
             End If
+            dr.Close()
             If ValueCountEx > 0 Then
                 Return True
             Else
@@ -1548,6 +1558,7 @@ Public Class GetData
             If dr.Read = True Then
                 ValueCountEx = Convert.ToInt16(dr.GetValue(0))
             End If
+            dr.Close()
             If ValueCountEx > 0 Then
                 Return True
             Else
@@ -1572,6 +1583,7 @@ Public Class GetData
             If dr.Read = True Then
                 ValueCountEx = Convert.ToInt16(dr.GetValue(0))
             End If
+            dr.Close()
             If ValueCountEx > 0 Then
                 Return False
             Else
@@ -1599,6 +1611,7 @@ Public Class GetData
                 If dr.Read = True Then
                     ValueCountEx = Convert.ToInt16(dr.GetValue(0))
                 End If
+                dr.Close()
                 If ValueCountEx > 0 Then
                     Return True
                 Else
@@ -1625,6 +1638,7 @@ Public Class GetData
             If dr.Read = True Then
                 ValueCountEx = Convert.ToInt32(dr.GetValue(0))
             End If
+            dr.Close()
             If ValueCountEx > 0 Then
                 Return False
             Else
@@ -1651,6 +1665,7 @@ Public Class GetData
                 ' Convert.ToInt16 throws above 32767 profiles, and the catch then returns 0.
                 ValueCountEx = Convert.ToInt16(dr.GetValue(0))
             End If
+            dr.Close()
             Return ValueCountEx
         Catch ex As Exception
             MessageBox.Show("aaa" & ex.Message)
@@ -1892,6 +1907,7 @@ Public Class GetData
         If dr.Read = True Then
             ValueCountEx = Convert.ToInt16(dr.GetValue(0))
         End If
+        dr.Close()
         If ValueCountEx > 0 Then
             Return True
         Else

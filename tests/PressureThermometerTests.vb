@@ -50,6 +50,14 @@ Public Class PressureThermometerTests
 
         Dim fever As DataRow = gd.getThermoReportSTData(Monday, Tuesday, Nothing, Nothing, False, True, 37, 0).Rows(0)
         Assert.Equal(New Object() {1L, 37.5, 37.5, 37.5, 0L}, fever.ItemArray)
+        Dim band As DataTable = Nothing
+        Dim hungarian As New Threading.Thread(Sub()
+                                                   Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("hu-HU")
+                                                   band = gd.getThermoReportSTData(Monday, Tuesday, Nothing, Nothing, False, True, 37.6F, 36.6F)
+                                               End Sub) With {.IsBackground = True}
+        hungarian.Start()
+        Assert.True(hungarian.Join(20000))
+        Assert.Equal(1L, band.Rows(0)("VCOU"))
         Assert.Equal({"21"}, Column(gd.getThermoChartScatterData1(GetData.ChartGroup.MTime, "en", Tuesday, Tuesday, Nothing, Nothing, False, True), "XAis"))
         Dim average As DataTable = gd.getThermoChartScatterAVGData1(GetData.ChartGroup.MWeek, "en", Monday, Tuesday, Nothing, Nothing, False, True)
         Assert.Equal({"Monday", "Tuesday"}, Column(average, "XAis"))

@@ -39,6 +39,9 @@ Public Class ScreenTests
             panel.RadioButton2.Checked = True
             Assert.True(panel.DTP_BGFrom.Enabled AndAlso panel.DTP_BGTo.Enabled)
             Assert.False(panel.ComboBox1.Enabled)
+            panel.DTP_BGFrom.Value = #1/5/2026#
+            panel.cb_Measure_QC.SelectedIndex = 1
+            Assert.Equal(#1/5/2026#, panel.DTP_BGFrom.Value.Date)
         End Using
     End Sub
 

@@ -27,11 +27,14 @@ Namespace OleDb
             End Using
         End Function
 
-        ''' <summary>Reads every row at once, so the reader holds no lock on the file.</summary>
-        Public Function ExecuteReader() As OleDbDataReader
+        ''' <summary>
+        ''' Reads every row at once, so the reader holds no lock on the file. With CloseConnection,
+        ''' closing the reader closes the connection.
+        ''' </summary>
+        Public Function ExecuteReader(ByVal behavior As CommandBehavior) As OleDbDataReader
             Dim dt As New DataTable
             Fill(dt)
-            Return New OleDbDataReader(dt)
+            Return New OleDbDataReader(dt, If(behavior = CommandBehavior.CloseConnection, Connection, Nothing))
         End Function
 
         Friend Function Fill(ByVal dt As DataTable) As Integer

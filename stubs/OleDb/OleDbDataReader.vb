@@ -3,10 +3,16 @@
 Namespace OleDb
     Public Class OleDbDataReader
         Private ReadOnly Rows As DataRowCollection
+        Private ReadOnly ClosesConnection As OleDbConnection
         Private Index As Integer = -1
 
-        Friend Sub New(ByVal dt As DataTable)
+        Friend Sub New(ByVal dt As DataTable, ByVal closesConnection As OleDbConnection)
             Rows = dt.Rows
+            Me.ClosesConnection = closesConnection
+        End Sub
+
+        Public Sub Close()
+            If ClosesConnection IsNot Nothing Then ClosesConnection.Close()
         End Sub
 
         Public Function Read() As Boolean
