@@ -50,14 +50,14 @@ Public Class BGDataCondition
         ComboBox1.DataSource = gs.getLanguageItem("DataRange", Lang)
         ComboBox1.DisplayMember = "LI_Context"
         ComboBox1.ValueMember = "LI_Cde"
-        ' 0 is DataList, 1 is Chart; Report matches neither branch, so the slot and chart group
-        ' controls keep their designer state.
-        If Me.DCType = 0 Then
+        ' Report matches neither branch, so the slot and chart group controls keep their designer
+        ' state.
+        If Me.DCType = DataConditionType.DataList Then
             SlotComboBox1.addSlotData(SlotComboBox.ComboBoxType.Query)
             SlotComboBox1.Visible = True
             Label2.Visible = False
             ChartGroupComboBox1.Visible = False
-        ElseIf Me.DCType = 1 Then
+        ElseIf Me.DCType = DataConditionType.Chart Then
             SlotComboBox1.addSlotData(SlotComboBox.ComboBoxType.Query)
             SlotComboBox1.Visible = True
             ChartGroupComboBox1.addChartGroupData()
@@ -118,8 +118,7 @@ Public Class BGDataCondition
     ''' 204.
     ''' </summary>
     Protected Sub AdjustObject()
-        Dim maxWidth As Integer = 0
-        maxWidth = Me.selectLabelObjectMaxX()
+        Dim maxWidth As Integer = Me.selectLabelObjectMaxX()
         If maxWidth + 5 < 194 Then
             maxWidth = 194
         Else
@@ -149,15 +148,13 @@ Public Class BGDataCondition
     End Sub
 
     Private Function selectLabelObjectMaxX() As Integer
-        Dim width As Integer = 0
         Dim list As New List(Of Integer)
         list.Add(RadioButton1.Size.Width)
         list.Add(RadioButton2.Size.Width)
         list.Add(Label1.Size.Width)
         list.Add(Label2.Size.Width)
         list.Sort()
-        width = list.Item(list.Count - 1)
-        Return width
+        Return list.Item(list.Count - 1)
     End Function
 
     Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label2.Click
