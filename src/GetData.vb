@@ -211,8 +211,8 @@ Public Class GetData
         Try
             Dim cnn As New DBAccess_OleDB(Me.DataDb)
             Dim strSelect As String = "delete from MResult where MR_AutoID = " & delID
-            ' Returns what ExecuteCmd reports as an Int32, or 0 after an error message.
-            Return Convert.ToInt32(cnn.ExecuteCmd(strSelect))
+            ' Returns the number of rows deleted, or 0 after an error message.
+            Return cnn.ExecuteCmd(strSelect)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             Return 0
@@ -916,17 +916,12 @@ Public Class GetData
             ' COUNT_AVG is always the index of the last group added.
             Dim tmpList As New List(Of List(Of Single))
             Dim tmpListStr As New List(Of String)
-            Dim tmpListValue As New List(Of Single)
-            Dim ValueCount As Integer = dtOri.Rows.Count
-
-            Dim i As Integer = 0
             Dim COUNT_AVG As Integer = 0
 
             ' Rows are grouped by runs of equal XAis, so the ORDER BY chosen above must keep equal
             ' keys next to each other. A key that comes back after a different one starts a second
             ' group with its own average. Keys A, A, B, A give three points: A, B, A.
             For Each row1 As DataRow In dtOri.Rows
-                i += 1
                 If ifFirst Then
                     tmpListStr.Add(row1.Item("XAis").ToString)
                     tmpList.Add(New List(Of Single))
@@ -951,7 +946,6 @@ Public Class GetData
             Dim dtNew As New DataTable
             Dim dr As DataRow
             Dim dc As DataColumn
-            dr = dtNew.NewRow
             dc = New DataColumn
             dc.DataType = System.Type.GetType("System.String")
             dc.ColumnName = "XAis"
@@ -1279,7 +1273,6 @@ Public Class GetData
             Dim tmpDt As New DataTable
             Dim dr As DataRow
             Dim dc As DataColumn
-            dr = tmpDt.NewRow
             dc = New DataColumn
             dc.DataType = System.Type.GetType("System.Single")
             dc.ColumnName = "VCOU"
@@ -1364,7 +1357,6 @@ Public Class GetData
             Dim tmpDt As New DataTable
             Dim dr As DataRow
             Dim dc As DataColumn
-            dr = tmpDt.NewRow
             dc = New DataColumn
             dc.DataType = System.Type.GetType("System.Single")
             dc.ColumnName = "VCOU"
