@@ -1906,12 +1906,12 @@ Public Class GetData
             Return False
         End If
     End Function
-    Public Function getMProjCode(ByVal meterID As String) As String
+    Public Function getMProjCode(ByVal autoid As String) As String
         Dim tStr As String = ""
         Dim cnn As New DBAccess_OleDB(Me.DataDb)
-        ' meterID is inlined as the MR_AutoID to match, so it must be numeric text. No row is
+        ' autoid is inlined as the MR_AutoID to match, so it must be numeric text. No row is
         ' turned into an empty string.
-        tStr = cnn.ExecuteScalar("select MR_MProjCode from MResult where MR_AutoID=" & meterID)
+        tStr = cnn.ExecuteScalar("select MR_MProjCode from MResult where MR_AutoID=" & autoid)
         If tStr Is Nothing Then
             tStr = ""
         End If
